@@ -72,10 +72,10 @@ Public Class XMLNodeSerializer
                 CreateList(child)
             Next
             level = level - 1
-            ' Trims to index + 1 slots, leaving one empty slot after the last node. A root with
-            ' two children ends with index 3 and a length of 4.
-            ReDim Preserve GlobeNodes(index)
         End If
+        ' Trims to index + 1 slots, leaving one empty slot after the last node. A root with
+        ' two children ends with index 3 and a length of 4; a lone root with index 1 and a length of 2.
+        ReDim Preserve GlobeNodes(index)
     End Sub
     Public Sub SaveNodes(ByVal RootNode As TreeNode, ByVal fName As String)
         ' create an array of the treeview nodes
