@@ -52,7 +52,7 @@ namespace Eco.Gameplay.Components
                 return InteractResult.Failure(new LocString($"Ecko Statue has already been found !"));
             var obj = worldobject.First();
 
-            var user = UserManager.Users.Where(user => user.LoggedIn).ToList().Random(1).ToList().First();
+            var user = UserManager.Users.Where(user => user.LoggedIn).ToList().Random(1).ToList().FirstOrDefault();
             if (user == null)
                 return InteractResult.Failure(new LocString($"Error ! No user connected. Strange no ?"));
 
