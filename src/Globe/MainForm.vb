@@ -1,7 +1,7 @@
 Namespace Globe
 ''' <summary>
 ''' Builds a tree with Add and saves it to, or loads it from, the named file as SOAP or XML.
-''' Each click takes a new serializer: both keep what they collected in the instance.
+''' Each click takes a new serializer.
 ''' </summary>
 Public Class MainForm
 

@@ -95,6 +95,7 @@ Public Class NodeSerializer
 
     Public Sub SaveNodes(ByVal RootNode As TreeNode, ByVal fName As String)
         ' create an array of the treeview nodes
+        GlobeNodes.Clear()
         CreateList(RootNode)
         Dim tmpStream As StreamWriter
         Dim formatter As New SoapFormatter

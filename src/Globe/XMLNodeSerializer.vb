@@ -55,6 +55,8 @@ Public Class XMLNodeSerializer
     Private Sub CreateList(ByVal node As TreeNode)
         Static index As Integer
         Static level As Integer = 0
+        ' Only the root is walked at level 0: each save fills the array from its start.
+        If level = 0 Then index = 0
         Dim objNode As New sNode
         Application.DoEvents()
         objNode.level = level

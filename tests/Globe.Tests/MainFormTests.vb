@@ -61,6 +61,24 @@ Public Class MainFormTests
         Assert.Equal("Earth()", RoundTrip(Sub(form) Add(form, "Earth", Nothing), "btnSaveXml", "btnLoadXml"))
     End Sub
 
+    ' One serializer saves, loads and saves again; a new one must read the tree back once.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ReusedSerializerSavesTheTreeOnce(ByVal xml As Boolean)
+        Dim fName As String = Path.GetTempFileName()
+        Using tv As New TreeView
+            tv.Nodes.Add("Earth").Nodes.Add("Europe")
+            Dim serializer As Object = If(xml, CObj(New XMLNodeSerializer), New NodeSerializer)
+            serializer.SaveNodes(tv.Nodes(0), fName)
+            serializer.LoadNodes(tv, fName)
+            serializer.SaveNodes(tv.Nodes(0), fName)
+            Dim fresh As Object = If(xml, CObj(New XMLNodeSerializer), New NodeSerializer)
+            fresh.LoadNodes(tv, fName)
+            Assert.Equal("Earth(Europe())", Dump(tv.Nodes))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SoapFileWithForeignTypeIsRefused()
         Dim fName As String = Path.GetTempFileName()
