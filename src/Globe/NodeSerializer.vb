@@ -37,8 +37,11 @@ Public Class NodeSerializer
         Dim formatter As New SoapFormatter
         formatter.Binder = New NodeListBinder()
         tmpStream = File.Open(fName, FileMode.Open)
-        GlobeNodes = CType(formatter.Deserialize(tmpStream), ArrayList)
-        tmpStream.Close()
+        Try
+            GlobeNodes = CType(formatter.Deserialize(tmpStream), ArrayList)
+        Finally
+            tmpStream.Close()
+        End Try
         showNodes(TV)
     End Sub
 

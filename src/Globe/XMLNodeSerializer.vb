@@ -19,8 +19,11 @@ Public Class XMLNodeSerializer
         ' The file must hold an array of sNode; the serializer is built for that array type.
         Dim formatter As New XmlSerializer(GlobeNodes.GetType)
         tmpStream = File.Open(fName, FileMode.Open)
-        GlobeNodes = CType(formatter.Deserialize(tmpStream), sNode())
-        tmpStream.Close()
+        Try
+            GlobeNodes = CType(formatter.Deserialize(tmpStream), sNode())
+        Finally
+            tmpStream.Close()
+        End Try
         showNodes(TV)
     End Sub
     Private Sub showNodes(ByVal TV As TreeView)
