@@ -53,8 +53,7 @@ Public Class NodeSerializer
         Dim trvNode As TreeNode = Nothing
         Dim previousLevel As Integer = 0
         For i As Integer = 0 To GlobeNodes.Count - 1
-            Dim obj As Object = GlobeNodes(i)
-            Dim curNodeObj As sNode = CType(obj, sNode)
+            Dim curNodeObj As sNode = CType(GlobeNodes(i), sNode)
             If curNodeObj.level = previousLevel Then
                 If trvNode Is Nothing Then
                     trvNode = TV.Nodes.Add(curNodeObj.node.ToString)

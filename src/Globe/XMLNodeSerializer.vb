@@ -31,8 +31,7 @@ Public Class XMLNodeSerializer
         Dim previousLevel As Integer = 0
         ' Length - 2 stops before the trailing empty slot left by CreateList's trim.
         For i As Integer = 0 To GlobeNodes.Length - 2
-            Dim obj As Object = GlobeNodes(i)
-            Dim curNodeObj As sNode = CType(obj, sNode)
+            Dim curNodeObj As sNode = GlobeNodes(i)
             If curNodeObj.level = previousLevel Then
                 If trvNode Is Nothing Then
                     trvNode = TV.Nodes.Add(curNodeObj.node.ToString)
