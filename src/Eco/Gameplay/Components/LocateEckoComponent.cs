@@ -23,7 +23,7 @@ namespace Eco.Gameplay.Components
 
         private int secondsToBeReady;
         private int progressPercent;
-        private int cpt = 0;
+        private int clickedTicks = 0;
 
         [Serialized]
         public bool IsReady { get; set; }
@@ -47,17 +47,17 @@ namespace Eco.Gameplay.Components
             if (progressPercent < 100)
                 return InteractResult.Failure(new LocString($"Not ready. Loading: {progressPercent}%"));
 
-            var worldobject = WorldObjectManager.All.Where(worldObject => worldObject.GetType() == typeof(EckoStatueObject) && worldObject.Creator.User == null).ToList();
-            if (worldobject.Count == 0)
+            var statues = WorldObjectManager.All.Where(worldObject => worldObject.GetType() == typeof(EckoStatueObject) && worldObject.Creator.User == null).ToList();
+            if (statues.Count == 0)
                 return InteractResult.Failure(new LocString($"Ecko Statue has already been found !"));
-            var obj = worldobject.First();
+            var statue = statues.First();
 
             var user = UserManager.Users.Where(user => user.LoggedIn).ToList().Random(1).ToList().FirstOrDefault();
             if (user == null)
                 return InteractResult.Failure(new LocString($"Error ! No user connected. Strange no ?"));
 
             var userPos = new Vector3(user.Position.x, 0, user.Position.z);
-            var objPos = new Vector3(obj.Position.x, 0, obj.Position.z);
+            var objPos = new Vector3(statue.Position.x, 0, statue.Position.z);
             var dist = Vector3.WrappedDistance(userPos, objPos);
 
             string message = "Freezing... (more than 500 blocks)";
@@ -94,9 +94,9 @@ namespace Eco.Gameplay.Components
             this.IsReady = progressPercent == 100;
             Parent.SetAnimatedState("IsReady", IsReady);
             if (IsClicked) {
-                cpt++;
-                if (cpt > 10) {
-                    cpt = 0;
+                clickedTicks++;
+                if (clickedTicks > 10) {
+                    clickedTicks = 0;
                     IsClicked = false;
                     Parent.SetAnimatedState("IsClicked", IsClicked);
                 }

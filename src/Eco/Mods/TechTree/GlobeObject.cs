@@ -58,7 +58,7 @@ namespace Eco.Mods.TechTree
             });
         }
 
-        private int cpt = 0;
+        private int tickCount = 0;
 
         public override InteractResult OnActLeft(InteractionContext context)
         {
@@ -81,16 +81,16 @@ namespace Eco.Mods.TechTree
         public override void Tick()
         {
             base.Tick();
-            cpt++;
+            tickCount++;
             UpdateRotationSpeed();
         }
 
         private void UpdateRotationSpeed()
         {
             var speed = GetComponent<LocateEckoComponent>().IsReady ? 10f : 1f;
-            if (cpt >= 300)
+            if (tickCount >= 300)
             {
-                cpt = 0;
+                tickCount = 0;
                 speed += 0.01f;
             }
             SetAnimatedState("RotationSpeed", speed);
