@@ -52,7 +52,7 @@ namespace Eco.Gameplay.Components
                 return InteractResult.Failure(new LocString($"Ecko Statue has already been found !"));
             var statue = statues.First();
 
-            var user = UserManager.Users.Where(user => user.LoggedIn).ToList().Random(1).ToList().FirstOrDefault();
+            var user = UserManager.Users.Where(user => user.LoggedIn).ToList().Random(1).FirstOrDefault();
             if (user == null)
                 return InteractResult.Failure(new LocString($"Error ! No user connected. Strange no ?"));
 
