@@ -57,8 +57,8 @@ namespace Eco.Gameplay.Components
                 return InteractResult.Failure(new LocString($"Error ! No user connected. Strange no ?"));
 
             var userPos = new Vector3(user.Position.x, 0, user.Position.z);
-            var objPos = new Vector3(statue.Position.x, 0, statue.Position.z);
-            var dist = Vector3.WrappedDistance(userPos, objPos);
+            var statuePos = new Vector3(statue.Position.x, 0, statue.Position.z);
+            var dist = Vector3.WrappedDistance(userPos, statuePos);
 
             string message = "Freezing... (more than 500 blocks)";
             if (dist < 30) {
